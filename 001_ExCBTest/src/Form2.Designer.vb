@@ -48,7 +48,7 @@ Partial Class Form2
         Me.Excb1.Colors.ListForeColor = System.Drawing.SystemColors.WindowText
         Me.Excb1.Colors.TBoxBackColor = System.Drawing.Color.AliceBlue
         Me.Excb1.Colors.TBoxForeColor = System.Drawing.Color.MediumBlue
-        Me.Excb1.CounterLoc = ExCB.ExCB._CounterLoc.Footer
+        Me.Excb1.CounterLoc = ExCB.ExCB._CounterLoc.BottomRight
         Me.Excb1.DisplayColumn = 3
         Me.Excb1.Filterable = True
         Me.Excb1.Font = New System.Drawing.Font("Arial", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))

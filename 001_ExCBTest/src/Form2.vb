@@ -26,64 +26,65 @@ Public Class Form2
     Private Sub Players_Column_Definitions()
 
         '/// ΑΠΟΚΡΥΨΗ ΣΤΗΛΗΣ.
-        Excb1.AddColumn("ID", 0, HorizontalAlignment.Left, ExCB.ExCB.DataType.Number,
-                        Nothing, Nothing, Nothing, 0, 0, ExCB.ExCB.SizeMode.Normal,
+        Excb1.AddColumn("ID", 0, HorizontalAlignment.Left, ExCB.ExCB.DataType._Numeric,
+                        Nothing, Nothing, Nothing, 0, 0, ExCB.ExCB.SizeMode._Stretch,
                         False, False, True, False)
 
         '/// ΤΥΠΟΣ: YesNo.
-        Excb1.AddColumn("European", 90, HorizontalAlignment.Center, ExCB.ExCB.DataType.YesNo,
-                        Nothing, Color.Blue, Color.FromArgb(255, 242, 251), 30, 16, ExCB.ExCB.SizeMode.Normal,
+        Excb1.AddColumn("European", 90, HorizontalAlignment.Center, ExCB.ExCB.DataType._LogicImg,
+                        Nothing, Color.Blue, Color.FromArgb(255, 242, 251), 30, 16, ExCB.ExCB.SizeMode._Stretch,
                         True, True, True, False)
 
         '/// ΤΥΠΟΣ: Αριθμός χωρίς δεκαδικά.
-        Excb1.AddColumn("Rank", 60, HorizontalAlignment.Center, ExCB.ExCB.DataType.Number,
-                        Nothing, Nothing, Nothing, 0, 0, ExCB.ExCB.SizeMode.Normal,
+        Excb1.AddColumn("Rank", 60, HorizontalAlignment.Center, ExCB.ExCB.DataType._Numeric,
+                        Nothing, Nothing, Nothing, 0, 0, ExCB.ExCB.SizeMode._Stretch,
                         True, False, True, True)
 
         '/// ΤΥΠΟΣ: Κείμενο.
-        Excb1.AddColumn("Name", 130, HorizontalAlignment.Left, ExCB.ExCB.DataType.[String],
-                        Nothing, Color.DarkBlue, Color.FromArgb(255, 253, 233), 0, 0, ExCB.ExCB.SizeMode.Normal,
+        Excb1.AddColumn("Name", 130, HorizontalAlignment.Left, ExCB.ExCB.DataType._Text,
+                        Nothing, Color.DarkBlue, Color.FromArgb(255, 253, 233), 0, 0, ExCB.ExCB.SizeMode._Stretch,
                         True, True, True, False)
 
         '/// ΤΥΠΟΣ: ImageFile.
 
-        Excb1.AddColumn("◄ Country", 100, HorizontalAlignment.Center, ExCB.ExCB.DataType.ImageFile,
-                        Nothing, Nothing, Color.FromArgb(231, 255, 227), 90, 60, ExCB.ExCB.SizeMode.Normal,
+        Excb1.AddColumn("◄ Country", 100, HorizontalAlignment.Center, ExCB.ExCB.DataType._Image,
+                        Nothing, Nothing, Color.FromArgb(231, 255, 227), 90, 60, ExCB.ExCB.SizeMode._Stretch,
                         True, True, True, True)
 
         '/// ΤΥΠΟΣ: ImageFile.
         '/// Ορίσμος του στυλ εκτύπωσης του ImageFile = 1.
-        Excb1.AddColumn("Photo", 120, HorizontalAlignment.Center, ExCB.ExCB.DataType.ImageFile,
-                        Nothing, Nothing, Color.FromArgb(255, 253, 233), 111, 148, ExCB.ExCB.SizeMode.StretchImage,
+        Excb1.AddColumn("Photo", 120, HorizontalAlignment.Center, ExCB.ExCB.DataType._Image,
+                        Nothing, Nothing, Color.FromArgb(255, 253, 233), 111, 148, ExCB.ExCB.SizeMode._Stretch,
                         True, True, True, False)
 
         '/// ΤΥΠΟΣ: Ημερομηνία.
-        Excb1.AddColumn("Birth Date", 90, HorizontalAlignment.Center, ExCB.ExCB.DataType.[Date],
-                        "dd.MMM.yyyy", Nothing, Nothing, 0, 0, ExCB.ExCB.SizeMode.Normal,
+        Excb1.AddColumn("Birth Date", 90, HorizontalAlignment.Center, ExCB.ExCB.DataType._Date,
+                        "dd.MMM.yyyy", Nothing, Nothing, 0, 0, ExCB.ExCB.SizeMode._Stretch,
                         True, True, True, False)
 
         '/// Αριθμός.
-        Excb1.AddColumn("Age", 55, HorizontalAlignment.Center, ExCB.ExCB.DataType.Number,
-                        Nothing, Color.White, Color.DarkBlue, 0, 0, ExCB.ExCB.SizeMode.Normal,
+        Excb1.AddColumn("Age", 55, HorizontalAlignment.Center, ExCB.ExCB.DataType._Numeric,
+                        Nothing, Color.White, Color.DarkBlue, 0, 0, ExCB.ExCB.SizeMode._Stretch,
                         True, True, True, False)
 
         '/// ΤΥΠΟΣ: Κείμενο.
-        Excb1.AddColumn("Team", 160, HorizontalAlignment.Left, ExCB.ExCB.DataType.[String],
-                        Nothing, Color.Maroon, Color.FromArgb(242, 248, 255), 0, 0, ExCB.ExCB.SizeMode.Normal,
+        Excb1.AddColumn("Team", 160, HorizontalAlignment.Left, ExCB.ExCB.DataType._Text,
+                        Nothing, Color.Maroon, Color.FromArgb(242, 248, 255), 0, 0, ExCB.ExCB.SizeMode._Stretch,
                         True, True, True, False)
 
         '/// ΤΥΠΟΣ: ImageFile.
         '/// Δεν εκτυπώνεται στην Print_Preview_Form.
-        Excb1.AddColumn("◄ Country", 90, HorizontalAlignment.Center, ExCB.ExCB.DataType.ImageFile,
-                        Nothing, Nothing, Color.FromArgb(255, 245, 255), 45, 30, ExCB.ExCB.SizeMode.Normal,
+        Excb1.AddColumn("◄ Country", 90, HorizontalAlignment.Center, ExCB.ExCB.DataType._Image,
+                        Nothing, Nothing, Color.FromArgb(255, 245, 255), 45, 30, ExCB.ExCB.SizeMode._Stretch,
                         True, True, True, True)
 
     End Sub
 
     Private Sub Read_Players()
 
-        ' StartupPath has no trailing separator, so one is appended.
-        Dim Photos_Path As String = Application.StartupPath & "\Images\"
+        ' StartupPath has no trailing separator, so one is appended; a forward slash, which
+        ' Image.FromFile reads on Windows and under Mono alike.
+        Dim Photos_Path As String = Application.StartupPath & "/Images/"
 
         ' There are ten slots, one per column, and values that are not strings are converted to
         ' text on assignment.

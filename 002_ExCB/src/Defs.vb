@@ -54,6 +54,16 @@ Friend Module Defs
         Public Type As Integer
     End Structure
 
+    '_ECT - Structure keeping, per image column and displayed row, the picture to embed
+    Public Structure _ECT
+        Public Row As Integer
+        Public Col As Integer
+        Public Img As Image
+        Public Width As Integer
+        Public Height As Integer
+        Public SzMod As ExCB.SizeMode
+    End Structure
+
 
     '_LVIStr - Structure containing ListViewItems Data
     Public Structure _LVIStr
@@ -67,11 +77,35 @@ Friend Module Defs
 
     '_cAttr - Structure containing ListViewColumn Attributes
     Public Structure _cAttr
-        Public _ColType As Integer             '0=String(Text); 1=Date/Time(Date); 2=Number(Integer or Single...); 4=image(ImageIndex); 8=Checkbox...
+        Public _Type As Integer                'ExCB.DataType: 0=_Text; 1=_Date; 2=_Numeric; 3=_LogicTxt; 4=_LogicImg; 5=_Image
+        Public _Format As String
         Public _Align As System.Windows.Forms.HorizontalAlignment
+        Public _X As Integer
+        Public _Width As Integer
+        Public Resizable As Boolean
+        Public Reordable As Boolean
+        Public Sortable As Boolean
+        Public _ArrowOnRight As Boolean
+        Public _BackColor As Color
+        Public _ForeColor As Color
+        Public _cbNo As Image
+        Public _cbYes As Image
+        Public _SizeMode As ExCB.SizeMode
+        Public _Sort As Integer                '0=Unsorted; 1=Ascending; 2=Descending
         Public _ImgIdx As Integer
         Public _ImgHeight As Integer
         Public _ImgWidth As Integer
+    End Structure
+
+    'HDITEM - Header item, as the native header reads it up to fmt
+    <StructLayout(LayoutKind.Sequential)> _
+    Public Structure HDITEM
+        Public mask As Integer
+        Public cxy As Integer
+        Public pszText As IntPtr
+        Public hbm As IntPtr
+        Public cchTextMax As Integer
+        Public fmt As Integer
     End Structure
 
     '_TBox - Structure TextBox Control
@@ -114,12 +148,12 @@ Friend Module Defs
     End Enum
 
     'V A R I A B L E S
-    Public _iSz As ExCB.Sz_ = New ExCB.Sz_
+    Public _iSz As Sz_ = New Sz_
     ''' <summary>
     ''' There is one instance of each for the whole assembly, so every reader sees the same sizes
     ''' and colours.
     ''' </summary>
-    Public _Colors As ExCB.Co_ = New ExCB.Co_
+    Public _Colors As Co_ = New Co_
 
     Public _Ts_Auto As ToolStripItem
     Public _Ts_Change As ToolStripItem
@@ -171,4 +205,5 @@ Friend Module Defs
 
     Public Declare Function SendMessage Lib "user32" (ByVal hWnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
     Public Declare Function SendMessage Lib "user32" (ByVal hWnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Rectangle) As Integer
+    Public Declare Function SendMessage Lib "user32" (ByVal hWnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByRef lParam As HDITEM) As Integer
 End Module

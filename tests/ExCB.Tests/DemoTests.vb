@@ -1,0 +1,35 @@
+Imports System.Reflection
+
+Public Class DemoTests
+
+    ' Job 1: the demo's own Form2, shown as the program shows it, holds the three players.
+    <Fact>
+    Public Sub Form2_Shows_Three_Players_As_Read_Players_Adds_Them()
+        Dim f As New ExCB_Test.Form2
+        f.Show()
+        Try
+            Dim cb As Global.ExCB.ExCB = f.Controls("Excb1")
+            Assert.Equal(3, cb.Count)
+            Assert.Equal(10, cb.Columns.Count)
+            Assert.Equal(0, cb.Columns(0).Width)
+            PressButton(cb)
+            Assert.Equal("3", cb.Label1.Text)
+            Dim age As MethodInfo = GetType(ExCB_Test.Form2).Assembly.GetType("ExCB_Test.Module1").GetMethod("Calc_Actual_Age")
+            Dim row As ListViewItem = cb.Items(0)
+            Assert.Equal("Cristiano Ronaldo", row.SubItems(3).Text)
+            Assert.Equal("05.Feb.1985", row.SubItems(6).Text)
+            Assert.Equal(age.Invoke(Nothing, {New Date(1985, 2, 5)}).ToString, row.SubItems(7).Text)
+            Assert.Equal("24.Jun.1987", cb.Items(1).SubItems(6).Text)
+            Assert.Equal("Frank Ribéry", cb.Items(2).SubItems(3).Text)
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    ' Presses the control's drop-down button the way a left mouse click does.
+    Friend Shared Sub PressButton(cb As Global.ExCB.ExCB, Optional button As MouseButtons = MouseButtons.Left)
+        GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance) _
+            .Invoke(cb.Button1, {New MouseEventArgs(button, 1, 0, 0, 0)})
+    End Sub
+
+End Class
