@@ -239,7 +239,8 @@ Public Class ExCB
         End Get
         Set(ByVal value As Integer)
             ' Out-of-range values, including -1, clear the selection and the text. A valid index
-            ' selects the list item, which raises ItemSelected.
+            ' selects the list item, which raises ItemSelected; all rows are put back first, as
+            ' RowSelect does, so that the list holds that row.
             If value < 0 OrElse value > _iRows Then
                 MyLV1.SelectedItems.Clear()
                 _SelRow = -1
@@ -247,6 +248,10 @@ Public Class ExCB
                 TextBox1.Text = ""
                 _Wrk = False
                 Exit Property
+            End If
+            If MyLV1._ItmStr.Length > MyLV1.Items.Count Then
+                _SelectAllRows()
+                _DisplayRows()
             End If
             MyLV1.Items(value).Selected = True
         End Set
@@ -258,10 +263,10 @@ Public Class ExCB
         End Get
         Set(ByVal value As String)
             _Wrk = True
-            ' RowSelect already sets the text box and the selection. Its Nothing result for no
-            ' match converts to 0 here.
-            Dim InPos As Integer = RowSelect(_DispCol, value)
-            If InPos = 0 Then
+            ' RowSelect already sets the text box and the selection. Its Nothing result means no
+            ' match.
+            Dim InPos As Object = RowSelect(_DispCol, value)
+            If InPos Is Nothing Then
                 MyLV1.SelectedItems.Clear()
             Else
                 MyLV1.Items(InPos).Selected = True
@@ -355,6 +360,8 @@ Public Class ExCB
             MyLV1.Columns.Clear()
             _ColAttr = Nothing
             _NCols = 0
+            _NCImg = 0
+            _EC_Tmp = Nothing
             _ColsX = 0
             _1stCol = True
             _MaxSiz = _VSArea
@@ -946,7 +953,7 @@ Public Class ExCB
         _NDRows = 0
         If _NSRows > 0 Then
             ' ReDim Preserve may change only the last dimension, so _NCImg must stay the same
-            ' between rebuilds once this array exists.
+            ' between rebuilds once this array exists; Clear(True) drops it with the columns.
             If _NCImg > 0 Then ReDim Preserve _EC_Tmp(0 To _NCImg - 1, 0 To _NSRows - 1)
             For R As Int32 = 0 To _NSRows - 1
                 AddSelRow(_SRows(R), R)
