@@ -12,7 +12,7 @@ Public Class DemoTests
             Assert.Equal(3, cb.Count)
             Assert.Equal(10, cb.Columns.Count)
             Assert.Equal(0, cb.Columns(0).Width)
-            PressButton(cb)
+            Host.Raise(cb.Button1, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
             Assert.Equal("3", cb.Label1.Text)
             Dim age As MethodInfo = GetType(ExCB_Test.Form2).Assembly.GetType("ExCB_Test.Module1").GetMethod("Calc_Actual_Age")
             Dim row As ListViewItem = cb.Items(0)
@@ -24,12 +24,6 @@ Public Class DemoTests
         Finally
             f.Dispose()
         End Try
-    End Sub
-
-    ' Presses the control's drop-down button the way a left mouse click does.
-    Friend Shared Sub PressButton(cb As Global.ExCB.ExCB, Optional button As MouseButtons = MouseButtons.Left)
-        GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance) _
-            .Invoke(cb.Button1, {New MouseEventArgs(button, 1, 0, 0, 0)})
     End Sub
 
 End Class
