@@ -20,7 +20,7 @@ Public Class ControlTests
         AddRows({"a", New Date(2001, 2, 3), 3.5, True, False, Pic, PicFile})
         Press()
         Dim Row As ListViewItem = CB.Items(0)
-        Assert.Equal({"a", "2001-02-03", "3.50", Chr(254), Chr(168), "0", "1"}, Listed_Row(Row))
+        Assert.Equal({"a", "2001-02-03", "3.50", Chr(254), Chr(168), "0", "1"}, Row.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(S) S.Text))
         Assert.Equal(Color.Yellow, Row.SubItems(0).BackColor)
         Assert.Equal(Color.Red, Row.SubItems(0).ForeColor)
         Assert.Equal(32, CB.MyLV1.SmallImageList.ImageSize.Height)
@@ -34,10 +34,6 @@ Public Class ControlTests
         Assert.Equal(New Size(20, 30), Boxes(1).Size)
         Assert.Equal(New Size(5, 5), Boxes(2).Image.Size)
     End Sub
-
-    Private Shared Function Listed_Row(ByVal Row As ListViewItem) As String()
-        Return Row.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(S) S.Text).ToArray
-    End Function
 
     <Fact>
     Public Sub Button_Drops_Down_And_Closes_The_List()
