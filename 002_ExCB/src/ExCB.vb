@@ -331,8 +331,8 @@ Public Class ExCB
 #Region "_ExCB.Public Methods"
     Public Function GetImage(ByVal ImageIndex As Integer) As Image
         Dim NI As Image = Nothing
-        ' Returns Nothing for a negative or out-of-range index.
-        If ImageIndex >= 0 Then If MyLV1._Images.Length > 0 And MyLV1._Images.Length > ImageIndex Then NI = MyLV1._Images(ImageIndex)
+        ' Returns Nothing for a negative or out-of-range index, or before any image was added.
+        If ImageIndex >= 0 AndAlso MyLV1._Images IsNot Nothing Then If MyLV1._Images.Length > 0 And MyLV1._Images.Length > ImageIndex Then NI = MyLV1._Images(ImageIndex)
         Return NI
     End Function
     Public Function ARGB(ByVal C As Color) As Integer
@@ -514,9 +514,9 @@ Public Class ExCB
         '           : An Int32 for the selected row (Visible)
         If MyLV1.Columns.Count > 0 Then
             Dim Sel As Integer = -1
-            ' When a filter has hidden rows, all rows are put back first so list position Jc
-            ' equals the row number in _ItmStr.
-            If MyLV1._ItmStr.Length > MyLV1.Items.Count Then
+            ' When a filter has hidden rows, or the list was never built, all rows are put back
+            ' first so list position Jc equals the row number in _ItmStr.
+            If _iRows + 1 > MyLV1.Items.Count Then
                 _SelectAllRows()
                 _DisplayRows()
             End If
@@ -560,7 +560,9 @@ Public Class ExCB
     Private Sub MyLV1_ItemSelectionChanged(ByVal sender As System.Object, _
                                            ByVal e As System.Windows.Forms.ListViewItemSelectionChangedEventArgs) _
                                            Handles MyLV1.ItemSelectionChanged
-        If _Wrk Then Exit Sub ' I.E. row selected from item text search, not by the user
+        ' _Wrk: row selected from item text search, not by the user. The old row's deselection
+        ' is no pick.
+        If _Wrk OrElse (e IsNot Nothing AndAlso Not e.IsSelected) Then Exit Sub
         Dim NC_1 As Integer = _NCols - 1
         Dim RowSel(0 To NC_1) As Object
         ' e is Nothing when RowSelect found no match. Logic columns are returned as Boolean, the

@@ -176,6 +176,7 @@ Public Class MyLV
         For i As Integer = _EmbeddedControls.Count - 1 To 0 Step -1
             Dim pb As PictureBox = _EmbeddedControls.Item(i).Control
             RemoveHandler pb.Click, AddressOf _embeddedControl_Click
+            pb.Dispose()
         Next
         _EmbeddedControls.Clear()
         ' Removes every child control of the list, not only the picture boxes.

@@ -35,19 +35,20 @@ Friend Class SortLV
         Dim YY As Object = DirectCast(y, ListViewItem).SubItems(_Column).Text
 
         If _Type = 2 Then 'Sort Numeric
-            ' Conversion stops at the first text CDbl rejects, and any operand not yet converted
-            ' stays a string. As numbers 9 sorts before 10; as text "10" sorts before "9".
+            ' Text that is no number counts as the lowest value, so it sorts before every number.
+            ' As numbers 9 sorts before 10; as text "10" sorts before "9".
             Try
-                XX = CDbl(DirectCast(x, ListViewItem).SubItems(_Column).Text)
-                YY = CDbl(DirectCast(y, ListViewItem).SubItems(_Column).Text)
+                XX = If(IsNumeric(XX), CDbl(XX), Double.MinValue)
+                YY = If(IsNumeric(YY), CDbl(YY), Double.MinValue)
             Catch
             End Try
 
         ElseIf _Type = 1 Then  'Sort Dates
             Try
-                ' OLE dates are doubles that grow with time, so later dates compare greater.
-                XX = CDate(DirectCast(x, ListViewItem).SubItems(_Column).Text).ToOADate
-                YY = CDate(DirectCast(y, ListViewItem).SubItems(_Column).Text).ToOADate
+                ' OLE dates are doubles that grow with time, so later dates compare greater. Text
+                ' that is no date counts as the lowest value.
+                XX = If(IsDate(XX), CDate(XX).ToOADate, Double.MinValue)
+                YY = If(IsDate(YY), CDate(YY).ToOADate, Double.MinValue)
             Catch
                 'DO NOTHING
             End Try

@@ -90,10 +90,11 @@ Public Class ControlTests
 
     <Fact>
     Public Sub Picking_A_Row_Or_Its_Picture_Selects_It()
-        Dim Picked As Object() = Nothing, At As Integer = -2
+        Dim Picked As Object() = Nothing, At As Integer = -2, Events As Integer = 0
         AddHandler CB.ItemSelected, Sub(A, I)
                                         Picked = A
                                         At = I
+                                        Events += 1
                                     End Sub
         CB.DisplayColumn = 1
         CB.AddColumn("Yes", DataType:=DT._LogicImg)
@@ -106,8 +107,11 @@ Public Class ControlTests
         Assert.Equal({CObj(False), "Bo"}, Picked)
         Assert.Equal(1, At)
         Press()
+        Events = 0
         Raise(CB.MyLV1._EmbeddedControls(0).Control, "OnClick", EventArgs.Empty)
         Assert.Equal("Al", CB.TextBox1.Text)
+        ' The old row's deselection raises nothing.
+        Assert.Equal(1, Events)
         Assert.Equal(0, At)
         Assert.Equal(True, Picked(0))
     End Sub
@@ -164,6 +168,8 @@ Public Class ControlTests
         AddHandler CB.ItemSelected, Sub(A, I) At = I
         CB.AddColumn("Name")
         CB.AddColumn("Yes", DataType:=DT._LogicTxt)
+        ' No row yet: nothing matches.
+        Assert.Null(CB.RowSelect(0, "Bob"))
         AddRows({"Bob", True}, {"Al", False})
         ' Before the list was ever opened, as after a filter, the row is put back first.
         CB.SelectedIndex = 1
@@ -195,7 +201,9 @@ Public Class ControlTests
         CB.AddColumn("Pic", DataType:=DT._Image)
         AddRows({"Al", New Bitmap(1, 1)}, {"Bo", New Bitmap(1, 1)})
         Press()
+        Dim OldBox As Control = CB.MyLV1._EmbeddedControls(0).Control
         CB.Clear()
+        Assert.True(OldBox.IsDisposed)
         Assert.Equal(0, CB.Count)
         Assert.Empty(CB.Items)
         Assert.Equal(2, CB.Columns.Count)
@@ -248,6 +256,7 @@ Public Class ControlTests
         Dim Pic As New Bitmap(2, 2)
         CB.AddColumn("Name")
         CB.AddColumn("Pic", DataType:=DT._Image)
+        Assert.Null(CB.GetImage(0))
         AddRows({"Al", Pic}, {"Bo", Nothing})
         Assert.Same(Pic, CB.GetImage(0))
         Assert.Null(CB.GetImage(1))

@@ -20,6 +20,9 @@ Public Class RuleTests
         Dim D1 As String = CStr(New Date(1999, 12, 20)), D2 As String = CStr(New Date(2000, 1, 10))
         Assert.Equal({D1, D2}, Sorted(1, 1, {D2, D1}))
         Assert.Equal({D2, D1}, Sorted(1, 2, {D1, D2}))
+        ' A cell that is no date or number sorts first.
+        Assert.Equal({"", D1, D2}, Sorted(1, 1, {D2, "", D1}))
+        Assert.Equal({"x", "9", "10"}, Sorted(2, 1, {"10", "x", "9"}))
         Assert.Equal({"9", "10", "100"}, Sorted(2, 1, {"100", "9", "10"}))
         Assert.Equal({"100", "10", "9"}, Sorted(2, 2, {"9", "100", "10"}))
     End Sub
