@@ -171,7 +171,7 @@ Friend Module Defs
     'Handle messages
     Public Const WM_USER = &H400
     Public Const WM_NOTIFY = &H4E
-    Public Const WM_NOTIFYREFLECT = WM_USER + &H1C
+    Public Const WM_NOTIFYREFLECT = WM_USER + &H1C00
     Public Const WM_NCHITTEST = &H84
     Public Const WM_PAINT = &HF
     Public Const WM_PARENTNOTIFY = &H210
@@ -192,7 +192,7 @@ Friend Module Defs
     'mouse land on Listview Header
     Public Const HTTRANSPARENT = (-1)
 
-    Public Const TCM_GETITEMRECT As Integer = 4616
+    Public Const TCM_GETITEMRECT As Integer = &H130A
 
     'Declarations to get Errors Description
     Public Declare Auto Function LocalAlloc Lib "Kernel32" (ByVal flags As Integer, ByVal count As Integer) As IntPtr

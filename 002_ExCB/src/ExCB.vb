@@ -137,7 +137,7 @@ Public Class ExCB
         Set(ByVal value As Integer)
             ' Values below 37 are stored as 37.
             _MinWidth = If(value < 37, 37, value)
-            Me.Width = value
+            Me.Width = _MinWidth
             _CalcSize()
         End Set
     End Property
@@ -636,7 +636,7 @@ Public Class ExCB
         Dim ItemInfo As Defs.HDITEM = Nothing
         ItemInfo.mask = 4
         ItemInfo.fmt = 32768 Or HA
-        Defs.SendMessage(MyLV1.Handle, 4620, Index, ItemInfo)
+        Defs.SendMessage(MyLV1.Header.Handle, 4620, Index, ItemInfo)
     End Sub
 
     Private Sub MyLV1_DrawColumnHeader(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawListViewColumnHeaderEventArgs) Handles MyLV1.DrawColumnHeader
@@ -644,7 +644,8 @@ Public Class ExCB
         ' the selection.
         If _Wrk Then Exit Sub
         e.DrawDefault = False
-        e.Graphics.FillRectangle(New SolidBrush(Colors_.HeadBackColor), e.Bounds)
+        Dim HeadBrush As New SolidBrush(Colors_.HeadBackColor)
+        e.Graphics.FillRectangle(HeadBrush, e.Bounds)
         Dim Bounds As Rectangle = e.Bounds
         Bounds.Width -= 1
         Bounds.Height -= 2
@@ -662,8 +663,9 @@ Public Class ExCB
                                             e.Bounds.Top, _
                                             Width - e.Bounds.Right, _
                                             e.Bounds.Height)
-            e.Graphics.FillRectangle(New SolidBrush(Colors_.HeadBackColor), FillRegion)
+            e.Graphics.FillRectangle(HeadBrush, FillRegion)
         End If
+        HeadBrush.Dispose()
 
         Dim Flags As TextFormatFlags = e.Header.TextAlign Or TextFormatFlags.VerticalCenter
         ' TextAlign is a HorizontalAlignment (Left 0, Right 1, Center 2) cast to TextFormatFlags,

@@ -14,7 +14,7 @@ Public Class MyLV
     Friend Sortable As Boolean = True           'Define if the list is sortable or not
     Private IL813 As ImageList = New ImageList  'An ImageList to capture the Item Images
     Private _CAtt() As _cAttr                   'Columns Attributes (Alignment, Item Type, Image Attributes)
-    Private Header As HeaderControl             'Addrress the Listview Header Control
+    Friend Header As HeaderControl              'Addrress the Listview Header Control
     ''' <summary>
     ''' 20 matches the smallest header height Sz_ allows. It is read only when the header handles
     ''' HDM_LAYOUT.
@@ -100,9 +100,9 @@ Public Class MyLV
                 Dim itemWidth As Integer = _CAtt(columnIndex)._ImgWidth
                 Dim itemBounds As Rectangle = ec.Item.GetBounds(ItemBoundsPortion.Entire)
 
-                ' A picture too wide for its column is shrunk to column width - 3. A column of 10
-                ' with an image of 13 gives 7.
-                If columnWidth + DX <= itemWidth Then
+                ' A picture wider than column width - 3 is shrunk to that. A column of 10 with an
+                ' image of 13 gives 7.
+                If columnWidth - DX < itemWidth Then
                     itemWidth = columnWidth - DX
                 End If
 
