@@ -249,7 +249,7 @@ Public Class ExCB
                 _Wrk = False
                 Exit Property
             End If
-            If MyLV1._ItmStr.Length > MyLV1.Items.Count Then
+            If _iRows + 1 > MyLV1.Items.Count Then
                 _SelectAllRows()
                 _DisplayRows()
             End If
@@ -560,8 +560,8 @@ Public Class ExCB
     Private Sub MyLV1_ItemSelectionChanged(ByVal sender As System.Object, _
                                            ByVal e As System.Windows.Forms.ListViewItemSelectionChangedEventArgs) _
                                            Handles MyLV1.ItemSelectionChanged
-        ' _Wrk: row selected from item text search, not by the user. The old row's deselection
-        ' is no pick.
+        ' Skipped while code selects a row (_Wrk), not the user, and for the old row's
+        ' deselection, which is no pick.
         If _Wrk OrElse (e IsNot Nothing AndAlso Not e.IsSelected) Then Exit Sub
         Dim NC_1 As Integer = _NCols - 1
         Dim RowSel(0 To NC_1) As Object
