@@ -398,9 +398,9 @@ Public Class ExCB
         If BackColor = Nothing Then _ColAttr(_NCols)._BackColor = MyLV1.BackColor Else _ColAttr(_NCols)._BackColor = BackColor
         If ForeColor = Nothing Then _ColAttr(_NCols)._ForeColor = Colors_.ListForeColor Else _ColAttr(_NCols)._ForeColor = ForeColor
 
-        ' Types above 3 (_LogicImg, _Image) are drawn as embedded images. _TCImg records their
-        ' column numbers in order, and _EC_Tmp keeps one slot per such column.
-        If _ColAttr(_NCols)._Type > 3 Then ' If the col contains anything but Logic with text, Single Char
+        ' Types above _LogicTxt (_LogicImg, _Image) are drawn as embedded images. _TCImg records
+        ' their column numbers in order, and _EC_Tmp keeps one slot per such column.
+        If _ColAttr(_NCols)._Type > DataType._LogicTxt Then ' If the col contains anything but Logic with text, Single Char
             ReDim Preserve _TCImg(0 To _NCImg)
             _TCImg(_NCImg) = _NCols
             _NCImg += 1
@@ -455,12 +455,12 @@ Public Class ExCB
                 If TypeOf ItemArray(C) Is Image Then
                     MyLV1._Images(II) = ItemArray(C)
                 ElseIf TypeOf ItemArray(C) Is String Then
-                    Dim El2 As String = ItemArray(C)
+                    Dim FilePath As String = ItemArray(C)
                     ' Under Option Compare Text this is true for any non-empty string. A path that
                     ' cannot be loaded leaves Nothing in the slot instead of failing the row.
-                    If El2 > "" Then
+                    If FilePath > "" Then
                         Try
-                            MyLV1._Images(II) = Image.FromFile(El2)
+                            MyLV1._Images(II) = Image.FromFile(FilePath)
                         Catch
                             MyLV1._Images(II) = Nothing
                         End Try
@@ -473,9 +473,9 @@ Public Class ExCB
                 Items(C) = II
             Else
                 Items(C) = ItemArray(C)
-                ' Only _Text, _Date and _Numeric (below 3) are formatted. On a conversion error,
-                ' OK keeps the raw value and Cancel closes the hosting form.
-                If CAt._Type < 3 AndAlso CAt._Format IsNot Nothing Then
+                ' Only _Text, _Date and _Numeric (below _LogicTxt) are formatted. On a conversion
+                ' error, OK keeps the raw value and Cancel closes the hosting form.
+                If CAt._Type < DataType._LogicTxt AndAlso CAt._Format IsNot Nothing Then
                     Try
                         If CAt._Type = DataType._Date Then Items(C) = Format(CDate(Items(C)), CAt._Format) _
                         Else If CAt._Type = DataType._Numeric Then Items(C) = Format(CDbl(Items(C)), CAt._Format) _
@@ -537,7 +537,7 @@ Public Class ExCB
                 MyLV1.Items(Sel).Selected = True    ' triggers ItemSelected event
                 MyLV1.Select()                      ' otherwise Item is only grayed out
                 If GetItem >= 0 Then
-                    Return If((_ColAttr(GetItem)._Type = DataType._LogicTxt OrElse _ColAttr(GetItem)._Type = DataType._LogicImg), CBool(_Char2Bool(MyLV1.Items(Sel).SubItems(GetItem).Text)), MyLV1.Items(Sel).SubItems(GetItem).Text)
+                    Return If((_ColAttr(GetItem)._Type = DataType._LogicTxt OrElse _ColAttr(GetItem)._Type = DataType._LogicImg), _Char2Bool(MyLV1.Items(Sel).SubItems(GetItem).Text), MyLV1.Items(Sel).SubItems(GetItem).Text)
                 Else
                     Return Sel
                 End If
@@ -672,14 +672,13 @@ Public Class ExCB
         ' where 1 means HorizontalCenter and 2 means Right. Any value above VerticalCenter (4)
         ' carries one of those bits, and the double Xor swaps them: Right goes from 5 to 6, and
         ' Center from 6 to 5.
-        If Flags > 4 Then Flags = Flags Xor TextFormatFlags.HorizontalCenter Xor TextFormatFlags.Right
-        Dim Text As String = e.Header.Text
+        If Flags > TextFormatFlags.VerticalCenter Then Flags = Flags Xor TextFormatFlags.HorizontalCenter Xor TextFormatFlags.Right
         ' The width of one space pads the text on both sides. The 8 by 13 arrow goes in the left
         ' pad, or past the text when _ArrowOnRight is set.
         Dim Mes As Size = TextRenderer.MeasureText(" ", e.Font)
         Dim DrW As Integer = Mes.Width    ' Extra LRS buffer for text
         Bounds = Rectangle.Inflate(e.Bounds, -DrW, 0)
-        TextRenderer.DrawText(e.Graphics, Text, e.Font, Bounds, Colors_.HeadForeColor, Flags)
+        TextRenderer.DrawText(e.Graphics, e.Header.Text, e.Font, Bounds, Colors_.HeadForeColor, Flags)
 
         If _ColAttr(e.ColumnIndex).Sortable Then
             If _ColAttr(e.ColumnIndex)._Sort > 0 Then
@@ -858,8 +857,7 @@ Public Class ExCB
         Dim cGF As Int16 = sGF
         Dim cBF As Int16 = sBF
 
-        Dim Registro As Int16 = 0
-        For tmp1 As Int16 = 0 To qSteps
+        For StepNo As Int16 = 0 To qSteps
             cR += QuantR
             cG += QuantG
             cB += QuantB
@@ -875,8 +873,7 @@ Public Class ExCB
 
             ' The pauses shrink from 30 to 2 ms, about 240 ms in all. They run on the UI thread,
             ' so each hover change blocks input for that long.
-            System.Threading.Thread.Sleep(30 - (Registro * 2))
-            Registro += 1
+            System.Threading.Thread.Sleep(30 - (StepNo * 2))
         Next
 
         ' ******************** Start/End Colors
@@ -1000,7 +997,7 @@ Public Class ExCB
                 NewRow.SubItems(C).Text = _Bool2Char(CBool(NewRow.SubItems(C).Text))
             End If
             NewRow.SubItems(C).BackColor = _ColAttr(C)._BackColor
-            NewRow.SubItems(C).ForeColor = If(_ColAttr(C)._Type > 3, _ColAttr(C)._BackColor, _ColAttr(C)._ForeColor)
+            NewRow.SubItems(C).ForeColor = If(_ColAttr(C)._Type > DataType._LogicTxt, _ColAttr(C)._BackColor, _ColAttr(C)._ForeColor)
         Next
         MyLV1.Items.Add(NewRow)
         For C As Int32 = 0 To _NCols - 1
@@ -1084,7 +1081,7 @@ Public Class ExCB
         TextBox1.Width = _MinWidth
         Label1.Height = LabHeight
         Dim LabHt1% = If(_BStyle = BorderStyle.None, Ht1, Ht2)
-        Label1.Visible = _CtLoc > 0
+        Label1.Visible = _CtLoc > _CounterLoc.None
         ' _CounterLoc values are TopLeft 1, BottomLeft 2, TopRight 3, BottomRight 4. Bit 1 is set
         ' for exactly the two top positions, which put the counter above the text box. None (0)
         ' hides the label.
@@ -1095,9 +1092,9 @@ Public Class ExCB
             TextBox1.Top = 0
             Label1.Top = LabHt1
         End If
-        ' Only TopRight (3) and BottomRight (4) exceed 2, so the right-hand positions right-align
-        ' the count.
-        Label1.TextAlign = If(_CtLoc > 2, ContentAlignment.MiddleRight, ContentAlignment.MiddleLeft)
+        ' Only TopRight (3) and BottomRight (4) exceed BottomLeft (2), so the right-hand
+        ' positions right-align the count.
+        Label1.TextAlign = If(_CtLoc > _CounterLoc.BottomLeft, ContentAlignment.MiddleRight, ContentAlignment.MiddleLeft)
         _LblBoxH = LabHt1 + LabHeight
         ' When the counter sits below the text box, the list starts right under the text box and
         ' covers the counter area. The list was added to Controls first, so it is in front.
@@ -1110,10 +1107,10 @@ Public Class ExCB
         Button1.Height = LabHt1 - 1
         Button1.Left = Me.Width - LabHt1
         Label1.Width = Button1.Left
-        Dim Dmy% = TextRenderer.MeasureText(" ", Font).Height
-        _ListRowHeight = Math.Max(Math.Max(Dmy, Sizes.ListRow_Height), _ListRowHeight)
+        Dim LineHeight% = TextRenderer.MeasureText(" ", Font).Height
+        _ListRowHeight = Math.Max(Math.Max(LineHeight, Sizes.ListRow_Height), _ListRowHeight)
         ' The header is at least four pixels taller than a line of text.
-        MyLV1._HeaderHeight = Math.Max(Sizes.ListHeader_Height, Dmy + 4)
+        MyLV1._HeaderHeight = Math.Max(Sizes.ListHeader_Height, LineHeight + 4)
         TB1.Dispose() : TB2.Dispose()
     End Sub
 

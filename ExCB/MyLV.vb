@@ -188,7 +188,7 @@ Public Class MyLV
     Private Sub _embeddedControl_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         SelectedItems.Clear()
         ' Item.Index is the row's current position, which can differ from the Row it was added at.
-        Items(_EmbeddedControls.Item(Val(sender.Tag)).Item.Index).Selected = True
+        Items(_EmbeddedControls.Item(sender.Tag).Item.Index).Selected = True
 
     End Sub
 

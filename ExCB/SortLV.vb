@@ -34,7 +34,7 @@ Friend Class SortLV
         Dim XX As Object = DirectCast(x, ListViewItem).SubItems(_Column).Text
         Dim YY As Object = DirectCast(y, ListViewItem).SubItems(_Column).Text
 
-        If _Type = 2 Then 'Sort Numeric
+        If _Type = ExCB.DataType._Numeric Then 'Sort Numeric
             ' Text that is no number counts as the lowest value, so it sorts before every number.
             ' As numbers 9 sorts before 10; as text "10" sorts before "9".
             Try
@@ -43,7 +43,7 @@ Friend Class SortLV
             Catch
             End Try
 
-        ElseIf _Type = 1 Then  'Sort Dates
+        ElseIf _Type = ExCB.DataType._Date Then  'Sort Dates
             Try
                 ' OLE dates are doubles that grow with time, so later dates compare greater. Text
                 ' that is no date counts as the lowest value.
@@ -57,24 +57,20 @@ Friend Class SortLV
 
         ' Only 1 means ascending. Any other value sorts descending by swapping the signs.
         If _Order = 1 Then    'Ascendig)
-            Dim Asc As Boolean = True
-
-            If Asc = (XX < YY) Then
+            If XX < YY Then
                 Cnf = -1
-            ElseIf Asc = (XX = YY) Then
+            ElseIf XX = YY Then
                 Cnf = 0
-            ElseIf Asc = (XX > YY) Then
+            ElseIf XX > YY Then
                 Cnf = 1
             End If
 
         Else                  'Descending
-            Dim Dsc As Boolean = True
-
-            If Dsc = (XX < YY) Then
+            If XX < YY Then
                 Cnf = 1
-            ElseIf Dsc = (XX = YY) Then
+            ElseIf XX = YY Then
                 Cnf = 0
-            ElseIf Dsc = (XX > YY) Then
+            ElseIf XX > YY Then
                 Cnf = -1
             End If
         End If

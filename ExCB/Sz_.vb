@@ -192,8 +192,7 @@ Class Sz_Conv
             ' argument list must keep that constructor's parameter order.
             Dim ci As ConstructorInfo = GetType(Sz_).GetConstructor(New Type() {GetType(Integer), GetType(Integer), GetType(Integer), GetType(Integer), GetType(Integer)})
             S = DirectCast(value, Sz_)
-            Dim TTT As List(Of Integer) = New List(Of Integer)(New Integer() {S.Image_Height, S.Image_Width, S.ListHeader_Height, S.ListRow_Height, S.YesNo_Height})
-            Return New InstanceDescriptor(ci, TTT)
+            Return New InstanceDescriptor(ci, New Integer() {S.Image_Height, S.Image_Width, S.ListHeader_Height, S.ListRow_Height, S.YesNo_Height})
         End If
 
         Return MyBase.ConvertTo(context, culture, value, destinationType)
