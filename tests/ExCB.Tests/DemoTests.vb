@@ -2,7 +2,7 @@ Imports System.Reflection
 
 Public Class DemoTests
 
-    ' Job 1: the demo's own Form2, shown as the program shows it, holds the three players.
+    ' The demo's own Form2, shown as the program shows it, holds the three players.
     <Fact>
     Public Sub Form2_Shows_Three_Players_As_Read_Players_Adds_Them()
         Dim f As New ExCB_Test.Form2
